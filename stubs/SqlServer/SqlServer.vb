@@ -176,7 +176,7 @@ Public Module Program
     Private Sub WriteError(ByVal reply As BinaryWriter, ByVal number As Integer, ByVal severity As Byte, ByVal message As String)
         Dim server = Encoding.Unicode.GetBytes(Environment.MachineName)
         reply.Write(CByte(&HAA))
-        reply.Write(CUShort(15 + 2 * message.Length + server.Length))
+        reply.Write(CUShort(14 + 2 * message.Length + server.Length))
         reply.Write(number)
         reply.Write(New Byte() {1, severity})
         reply.Write(CUShort(message.Length))
