@@ -15,7 +15,6 @@ Public Class Form1Tests
         Do Until File.Exists(Path.Combine(Folder, "data", "SQLEXPRESS", "master.mdf"))
             Threading.Thread.Sleep(50)
         Loop
-        Threading.Thread.Sleep(500)
     End Sub
 
     Private Shared Function Install(ByVal ParamArray instances() As String) As Form1

@@ -11,8 +11,8 @@ Public Module Program
     Public Sub Main(ByVal args() As String)
         DataFolder = args(0) : Login = args(1) : Password = args(2)
         Instances("MSSQLSERVER") = 1433
-        For Each named In args.Skip(3)
-            Instances(named.Split(":"c)(0)) = CInt(named.Split(":"c)(1))
+        For Each named In args.Skip(3).Select(Function(a) a.Split(":"c))
+            Instances(named(0)) = CInt(named(1))
         Next
         Using key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\Microsoft SQL Server")
             key.SetValue("InstalledInstances", Instances.Keys.ToArray())
@@ -20,10 +20,11 @@ Public Module Program
         Dim browser As New UdpClient(New IPEndPoint(IPAddress.Loopback, 1434))
         For Each entry In Instances
             Dim instance = entry.Key
-            Directory.CreateDirectory(Path.Combine(DataFolder, instance))
-            File.AppendAllText(Path.Combine(DataFolder, instance, "master.mdf"), "")
             Dim listener As New TcpListener(IPAddress.Loopback, entry.Value)
             listener.Start()
+            ' master is written once the instance listens, so its file tells that the instance is up.
+            Directory.CreateDirectory(Path.Combine(DataFolder, instance))
+            File.AppendAllText(Path.Combine(DataFolder, instance, "master.mdf"), "")
             Run(Sub()
                     Do
                         Dim client = listener.AcceptTcpClient()
@@ -76,7 +77,8 @@ Public Module Program
                     If (header(1) And 1) = 0 Then Continue Do
                     Dim request = message.ToArray()
                     message.SetLength(0)
-                    Dim reply As New BinaryWriter(New MemoryStream())
+                    Dim replyData As New MemoryStream()
+                    Dim reply As New BinaryWriter(replyData)
                     Select Case header(0)
                         Case &H12 ' PRELOGIN: version 16.0.1000, encryption not supported
                             reply.Write(New Byte() {0, 0, 11, 0, 6, 1, 0, 17, 0, 1, 255, 16, 0, 3, 232, 0, 0, 2})
@@ -87,7 +89,7 @@ Public Module Program
                         Case Else
                             Continue Do
                     End Select
-                    Send(stream, CType(reply.BaseStream, MemoryStream).ToArray())
+                    Send(stream, replyData.ToArray())
                 Loop
             End Using
         Catch ex As IOException
