@@ -129,6 +129,8 @@ Public Class Form1
         '**********************************
         Dim thread As New Thread(New ParameterizedThreadStart(AddressOf CargaInstancias))
         ' GetDataSources blocks while waiting for network replies, so it runs off the UI thread.
+        ' In the background it ends with the program when the window closes, before it Invokes the closed form.
+        thread.IsBackground = True
         thread.Start(cboInstancias)
     End Sub
 

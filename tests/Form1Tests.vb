@@ -82,6 +82,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub FindListsTheServerOfEachInstanceOnTheNetwork()
+        Dim clicks As New List(Of String)
         Using form = Install()
             Dim combo = CType(form.Controls("cboInstancias"), ComboBox)
             combo.Items.Add("antes")
@@ -91,6 +92,28 @@ Public Class Form1Tests
                 Application.DoEvents()
             Loop
             Assert.Equal({"localhost", "localhost"}, combo.Items.Cast(Of String)())
+            For Each button In {form.Controls("Button1"), form.Controls("btnSalir")}
+                clicks.Add("mousemove --window {0} " & (button.Left + button.Width \ 2) & " " & (button.Top + button.Height \ 2) & " click 1")
+            Next
+        End Using
+        ' "..." then "Salir" in the program itself: it ends without an error from the search still running.
+        Using program = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "crearBaseDatosSQLVB.exe") & """") With {.UseShellExecute = False})
+            Dim window = ""
+            Do Until window <> "" OrElse program.HasExited
+                window = Xdotool("search --onlyvisible --name ""^Crear base de datos""")
+            Loop
+            For Each action In clicks
+                Xdotool(String.Format(action, window))
+            Next
+            Assert.True(program.WaitForExit(10000))
+            Assert.Equal(0, program.ExitCode)
         End Using
     End Sub
+
+    ' Runs xdotool, which moves and clicks the pointer of the X display, and returns what it prints.
+    Private Shared Function Xdotool(ByVal arguments As String) As String
+        Using run = Process.Start(New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Return run.StandardOutput.ReadToEnd().Trim()
+        End Using
+    End Function
 End Class
