@@ -22,11 +22,11 @@ Public Class Form1
         Dim miTexto As String
         
         'preparamos la conexion
-        miTexto = "Data Source=" & cboInstancias.Text & _
-                     ";Initial Catalog=" & dbMaster.Text & _
-                     ";Persist Security Info=True;User ID=" & _
-                     Usuario.Text & ";Password=" & Contrasena.Text & _
-                     ";Connect Timeout=30"
+        miTexto = New SqlConnectionStringBuilder With {.DataSource = cboInstancias.Text, _
+                     .InitialCatalog = dbMaster.Text, _
+                     .PersistSecurityInfo = True, .UserID = _
+                     Usuario.Text, .Password = Contrasena.Text, _
+                     .ConnectTimeout = 30}.ConnectionString
 
         'inicializamos
         ConexionSQL = New SqlConnection()
