@@ -81,6 +81,7 @@ Public Class Form1
         ' combo with no items.
         If regKey Is Nothing Then Return New String() {}
         instancias = regKey.GetValue("InstalledInstances", New String() {})
+        regKey.Close()
         'Devolvemos
         Return instancias
     End Function
