@@ -120,6 +120,8 @@ Public Class Form1
 
     End Sub
 
+    Private busqueda As Thread
+
     '*********************************
     '* Carga de Instancias Disponibles
     '*********************************
@@ -128,10 +130,13 @@ Public Class Form1
         '* lanzando un proceso que las busca y así
         '* no se queda bloqueado el Form 
         '**********************************
+        ' A search still running would clear and fill the combo alongside a second one.
+        If busqueda IsNot Nothing AndAlso busqueda.IsAlive Then Exit Sub
         Dim thread As New Thread(New ParameterizedThreadStart(AddressOf CargaInstancias))
         ' GetDataSources blocks while waiting for network replies, so it runs off the UI thread.
         ' In the background it ends with the program when the window closes, before it Invokes the closed form.
         thread.IsBackground = True
+        busqueda = thread
         thread.Start(cboInstancias)
     End Sub
 
