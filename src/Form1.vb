@@ -29,8 +29,6 @@ Public Class Form1
                      .ConnectTimeout = 30}.ConnectionString
 
         'inicializamos
-        ConexionSQL = New SqlConnection()
-
         ConexionSQL = New SqlConnection(miTexto)
 
         Try
