@@ -19,17 +19,17 @@ Public Class Form1
         Dim cadenaSQL As String
         Dim objComando As SqlCommand
         
-        Dim miTexto As String
+        Dim cadenaConexion As String
         
         'preparamos la conexion
-        miTexto = New SqlConnectionStringBuilder With {.DataSource = cboInstancias.Text, _
+        cadenaConexion = New SqlConnectionStringBuilder With {.DataSource = cboInstancias.Text, _
                      .InitialCatalog = dbMaster.Text, _
                      .PersistSecurityInfo = True, .UserID = _
                      Usuario.Text, .Password = Contrasena.Text, _
                      .ConnectTimeout = 30}.ConnectionString
 
         'inicializamos
-        ConexionSQL = New SqlConnection(miTexto)
+        ConexionSQL = New SqlConnection(cadenaConexion)
 
         Try
             ' Open fails on bad credentials, an unknown instance or after the 30 second timeout;
