@@ -143,7 +143,7 @@ Public Class Form1
     ''' Signatures must match AddItemToList and LimpiaTCombo for Invoke to call them.
     ''' </summary>
     Delegate Sub AddItemCallBack(ByVal Item As String)
-    Delegate Sub LimpiaCOmbo()
+    Delegate Sub LimpiaCombo()
 
 
     Public Sub CargaInstancias(ByVal Combo As Object)
@@ -191,7 +191,7 @@ Public Class Form1
         '* Método que Limpia al TCombo desde un Thread
         '****
         If Me.cboInstancias.InvokeRequired Then
-            Dim Itm As New LimpiaCOmbo(AddressOf LimpiaTCombo)
+            Dim Itm As New LimpiaCombo(AddressOf LimpiaTCombo)
             Me.Invoke(Itm)
         Else
             Me.cboInstancias.Items.Clear()
